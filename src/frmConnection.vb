@@ -360,6 +360,7 @@ Public Class FrmConnection
     End Function
 
     Public Sub UpdateRegistry()
+        hshresult = GetIP()
         Dim newIP As String = hshresult.Item("IP").ToString
         If Not newIP.ToUpper.Contains("\GFT") Then
             newIP = newIP & "\GFT"

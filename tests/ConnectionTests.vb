@@ -1,0 +1,50 @@
+Imports System.IO
+Imports ConnectionChanger
+Imports Xunit
+
+'the SQL Server stand-in, started for the tests of a class: instance GFT on 127.0.0.1, serving the database POSDB
+Public Class SqlServerFixture
+    Implements IDisposable
+
+    ReadOnly Server As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(Application.StartupPath, "SqlServer.exe") & """ GFT POSDB") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+
+    Public Sub New()
+        Server.StandardOutput.ReadLine()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Server.Kill()
+    End Sub
+End Class
+
+Public Class ConnectionTests
+    Implements IClassFixture(Of SqlServerFixture)
+
+    <Fact>
+    Public Sub TestConnectionOpensOnlyAServedDatabaseWhereAServerAnswers()
+        InitApplicationPrep("ConnectionChangerTests")
+        For Each attempt In {Tuple.Create("127.0.0.1\GFT", "POSDB", ""), Tuple.Create("127.0.0.1\GFT", "OTHERDB", "Cannot open database ""OTHERDB"""), Tuple.Create("127.0.0.2\GFT", "POSDB", "Proc: getConnection")}
+            initializeConnectionObject("POS")
+            OverrideDatasourceName(attempt.Item1)
+            Dim logged As Integer = TestForm.LogText().Length
+            Assert.Equal(attempt.Item3 = "", getConnection(attempt.Item2, New SqlClient.SqlConnection, False, ""))
+            Assert.Contains(attempt.Item3, TestForm.LogText().Substring(logged))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ApplySavesTheActiveServerWithGFTOnceForTheProductsNextConnection()
+        InitApplicationPrep("ConnectionChangerTests")
+        For Each ip In {"127.0.0.1", "127.0.0.1\GFT"}
+            setLocalData("", "ServerPath", "")
+            Using form = TestForm.Listing("Local=" & ip)
+                form.GrdIPList.CurrentCell = form.GrdIPList.Rows(0).Cells(1)
+                form.BtnApply.PerformClick()
+                Assert.True(form.IsDisposed)
+                Assert.Equal(form.fnencrypt("127.0.0.1\GFT", ""), form.GetRegistryValue("HKEY_CURRENT_USER\Software\ConnectionChangerTests", "ServerPath", ""))
+            End Using
+            initializeConnectionObject("POS")
+            Assert.True(getConnection("POSDB", New SqlClient.SqlConnection, False, ""))
+        Next
+    End Sub
+End Class
