@@ -41,7 +41,7 @@ Public Class ConnectionTests
                 form.GrdIPList.CurrentCell = form.GrdIPList.Rows(0).Cells(1)
                 form.BtnApply.PerformClick()
                 Assert.True(form.IsDisposed)
-                Assert.Equal(form.fnencrypt("127.0.0.1\GFT", ""), form.GetRegistryValue("HKEY_CURRENT_USER\Software\ConnectionChangerTests", "ServerPath", ""))
+                Assert.Equal(form.fnencrypt("127.0.0.1\GFT", ""), form.GetRegistryValue(TestForm.TestData, "ServerPath", ""))
             End Using
             initializeConnectionObject("POS")
             Assert.True(getConnection("POSDB", New SqlClient.SqlConnection, False, ""))

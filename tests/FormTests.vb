@@ -5,6 +5,7 @@ Imports Xunit
 'FrmConnection as the tests show it: without Activated, which ends any program not started with a product and a database
 Friend Class TestForm
     Inherits FrmConnection
+    Public Const TestData As String = "HKEY_CURRENT_USER\Software\ConnectionChangerTests"
 
     Protected Overrides Sub OnActivated(ByVal e As EventArgs)
     End Sub
@@ -32,7 +33,6 @@ Friend Class TestForm
 End Class
 
 Public Class FormTests
-    Const TestData As String = "HKEY_CURRENT_USER\Software\ConnectionChangerTests"
 
     <Fact>
     Public Sub ProgramEndsAtOnceUnlessStartedWithProductAndDatabase()
@@ -99,7 +99,7 @@ Public Class FormTests
             form.btnCancel.PerformClick()
             Assert.True(form.IsDisposed)
         End Using
-        Assert.Equal("unchanged", Microsoft.Win32.Registry.GetValue(TestData, "ServerPath", ""))
+        Assert.Equal("unchanged", Microsoft.Win32.Registry.GetValue(TestForm.TestData, "ServerPath", ""))
     End Sub
 
     <Fact>
@@ -113,8 +113,8 @@ Public Class FormTests
     <Fact>
     Public Sub RegistryHelpersReadWhatTheyWriteAndLogAFailure()
         Using form As New TestForm
-            form.SetRegistryValue(TestData, "Probe", "written")
-            Assert.Equal("written", form.GetRegistryValue(TestData, "Probe", ""))
+            form.SetRegistryValue(TestForm.TestData, "Probe", "written")
+            Assert.Equal("written", form.GetRegistryValue(TestForm.TestData, "Probe", ""))
             Assert.Equal("", form.GetRegistryValue("NoSuchRoot\Key", "Probe", "default"))
             Assert.Contains("Proc: GetRegistryValue", TestForm.LogText())
         End Using
