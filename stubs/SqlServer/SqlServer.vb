@@ -8,7 +8,8 @@ Imports System.Text
 Imports System.Threading
 
 Module SqlServer
-    Const ServerVersion As String = "14.0.1000"
+    'major, minor and build (two bytes, big-endian): 14.0.1000
+    ReadOnly ServerVersion() As Byte = {14, 0, 3, 232}
     Dim InstanceName As String
     Dim Databases As New List(Of String)
 
@@ -38,7 +39,7 @@ Module SqlServer
             Dim sender As IPEndPoint = Nothing
             Dim request() As Byte = browser.Receive(sender)
             If request.Length > 2 AndAlso request(0) = 4 AndAlso String.Equals(Encoding.ASCII.GetString(request, 1, request.Length - 1).TrimEnd(Chr(0)), InstanceName, StringComparison.OrdinalIgnoreCase) Then
-                Dim details() As Byte = Encoding.ASCII.GetBytes("ServerName;" & Environment.MachineName & ";InstanceName;" & InstanceName & ";IsClustered;No;Version;" & ServerVersion & ";tcp;" & port & ";;")
+                Dim details() As Byte = Encoding.ASCII.GetBytes("ServerName;" & Environment.MachineName & ";InstanceName;" & InstanceName & ";IsClustered;No;Version;" & ServerVersion(0) & "." & ServerVersion(1) & "." & (ServerVersion(2) * 256 + ServerVersion(3)) & ";tcp;" & port & ";;")
                 Dim answer As New List(Of Byte) From {5}
                 answer.AddRange(BitConverter.GetBytes(CUShort(details.Length)))
                 answer.AddRange(details)
@@ -106,7 +107,7 @@ Module SqlServer
             Dim value() As Byte = Nothing
             Select Case request(i)
                 Case 0
-                    value = New Byte() {14, 0, 3, 232, 0, 0}
+                    value = ServerVersion.Concat(New Byte() {0, 0}).ToArray()
                 Case 1
                     value = New Byte() {2}
                 Case 2
@@ -147,7 +148,7 @@ Module SqlServer
             body = New List(Of Byte) From {1}
             body.AddRange(tdsVersion)
             body.AddRange(BVarChar("SqlServer stand-in"))
-            body.AddRange(New Byte() {14, 0, 3, 232})
+            body.AddRange(ServerVersion)
             AddToken(answer, &HAD, body)
         Else
             'ERROR 4060: number, state, class, message, server, procedure, line
