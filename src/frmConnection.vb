@@ -7,6 +7,7 @@ Public Class FrmConnection
     Dim hshresult As Hashtable
     Dim dbname As String
     Dim prodName As String
+    Dim testedRowIndex As Integer = -1
 
 #Region "Private Sub FrmConnection_Activated"
     Private Sub FrmConnection_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
@@ -70,7 +71,7 @@ Public Class FrmConnection
                     RowIndex = GrdIPList.ActiveRow.Index
                     BtnApply.Enabled = False
                 Else
-                    BtnApply.Enabled = True
+                    BtnApply.Enabled = (RowIndex = testedRowIndex)
                 End If
             End If
         Catch ex As Exception
@@ -114,12 +115,17 @@ Public Class FrmConnection
                     If getConnection(dbname, New SqlClient.SqlConnection, False, "") Then
                         MsgBox("Connection to " & hshresult.Item("Name") & " success.", MsgBoxStyle.Information, "AlreLin")
                         BtnApply.Enabled = True
+                        testedRowIndex = GrdIPList.ActiveRow.Index
                     Else
                         BtnApply.Enabled = False
+                        testedRowIndex = -1
                         MsgBox("Connection to " & hshresult.Item("Name") & " failed.")
                     End If
                 Catch ex As Exception
-
+                    BtnApply.Enabled = False
+                    testedRowIndex = -1
+                    WriteLog("Proc: btnTest_Click" & vbCrLf & ex.Message)
+                    MsgBox("Connection to " & hshresult.Item("Name") & " failed.")
                 Finally
                     Me.Cursor = Cursors.Arrow
                 End Try
@@ -159,7 +165,8 @@ Public Class FrmConnection
             UpdateRegistry()
             Me.Close()
         Catch ex As Exception
-
+            WriteLog("Proc: BtnApply_Click" & vbCrLf & ex.Message)
+            MsgBox("Server path not saved." & vbCrLf & ex.Message)
         End Try
     End Sub
 

@@ -33,12 +33,30 @@ Public Class ConnectionTests
     End Sub
 
     <Fact>
+    Public Sub ApplyIsEnabledOnlyForTheRowThatPassedItsTest()
+        InitApplicationPrep("ConnectionChangerTests")
+        Using form = TestForm.Listing("Local=127.0.0.1", "Other=127.0.0.2")
+            form.StartedWith("POS", "POSDB")
+            Dim grid = form.GrdIPList
+            grid.CurrentCell = grid.Rows(1).Cells(0)
+            grid.CurrentCell = grid.Rows(1).Cells(1)
+            Assert.False(form.BtnApply.Enabled)
+            Assert.Equal("AlreLin", form.TitleShownBy(form.btnTest))
+            grid.CurrentCell = grid.Rows(1).Cells(0)
+            Assert.True(form.BtnApply.Enabled)
+            grid.CurrentCell = grid.Rows(0).Cells(0)
+            Assert.False(form.BtnApply.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ApplySavesTheActiveServerWithGFTOnceForTheProductsNextConnection()
         InitApplicationPrep("ConnectionChangerTests")
         For Each ip In {"127.0.0.1", "127.0.0.1\GFT"}
             setLocalData("", "ServerPath", "")
             Using form = TestForm.Listing("Local=" & ip)
-                form.GrdIPList.CurrentCell = form.GrdIPList.Rows(0).Cells(1)
+                form.StartedWith("POS", "POSDB")
+                Assert.Equal("AlreLin", form.TitleShownBy(form.btnTest))
                 form.BtnApply.PerformClick()
                 Assert.True(form.IsDisposed)
                 Assert.Equal(form.fnencrypt("127.0.0.1\GFT", ""), form.GetRegistryValue(TestForm.TestData, "ServerPath", ""))

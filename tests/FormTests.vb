@@ -16,6 +16,27 @@ Friend Class TestForm
         Return e.SuppressKeyPress
     End Function
 
+    'what Activated keeps of the program's command line
+    Public Sub StartedWith(ByVal product As String, ByVal database As String)
+        GetType(FrmConnection).GetField("prodName", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Me, product)
+        GetType(FrmConnection).GetField("dbname", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Me, database)
+    End Sub
+
+    'clicks the button and closes the message box that it shows: gives the box's title, or Nothing when none is shown
+    Public Function TitleShownBy(ByVal button As Button) As String
+        Dim title As String = Nothing
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each box As Form In Application.OpenForms
+                                        If box IsNot Me Then title = box.Text : box.Close() : Exit For
+                                    Next
+                                End Sub
+        closer.Start()
+        button.PerformClick()
+        closer.Dispose()
+        Return title
+    End Function
+
     'shows the form with the servers ("Name=IP") of a RemoteIPList file
     Public Shared Function Listing(ByVal ParamArray servers() As String) As TestForm
         Dim path As String = IO.Path.GetTempFileName()
@@ -76,17 +97,6 @@ Public Class FormTests
             form.LoadData(1, Path.Combine(Application.StartupPath, "NoSuchList.xml"))
             Assert.Equal(0, form.GrdIPList.Rows.Count)
             Assert.Empty(form.GetIP())
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ApplyIsDisabledByAnotherRowAndEnabledByTheSameRowAgain()
-        Using form = TestForm.Listing("Local=127.0.0.1", "Other=127.0.0.2")
-            form.BtnApply.Enabled = True
-            form.GrdIPList.CurrentCell = form.GrdIPList.Rows(1).Cells(0)
-            Assert.False(form.BtnApply.Enabled)
-            form.GrdIPList.CurrentCell = form.GrdIPList.Rows(1).Cells(1)
-            Assert.True(form.BtnApply.Enabled)
         End Using
     End Sub
 
