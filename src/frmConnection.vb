@@ -34,7 +34,7 @@ Public Class FrmConnection
     End Sub
 #End Region
 
-    Private Sub Form1_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub FrmConnection_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
         If e.Control And e.KeyCode = Keys.F4 Then
             e.SuppressKeyPress = True
         End If
