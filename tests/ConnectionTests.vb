@@ -22,7 +22,7 @@ Public Class ConnectionTests
 
     <Fact>
     Public Sub TestConnectionOpensOnlyAServedDatabaseWhereAServerAnswers()
-        InitApplicationPrep("ConnectionChangerTests")
+        InitApplicationPrep(TestForm.TestApp)
         For Each attempt In {Tuple.Create("127.0.0.1\GFT", "POSDB", ""), Tuple.Create("127.0.0.1\GFT", "OTHERDB", "Cannot open database ""OTHERDB"""), Tuple.Create("127.0.0.2\GFT", "POSDB", "Proc: getConnection")}
             initializeConnectionObject("POS")
             OverrideDatasourceName(attempt.Item1)
@@ -34,7 +34,7 @@ Public Class ConnectionTests
 
     <Fact>
     Public Sub ApplyIsEnabledOnlyForTheRowThatPassedItsTest()
-        InitApplicationPrep("ConnectionChangerTests")
+        InitApplicationPrep(TestForm.TestApp)
         Using form = TestForm.Listing("Local=127.0.0.1", "Other=127.0.0.2")
             form.StartedWith("POS", "POSDB")
             Dim grid = form.GrdIPList
@@ -51,7 +51,7 @@ Public Class ConnectionTests
 
     <Fact>
     Public Sub ApplySavesTheActiveServerWithGFTOnceForTheProductsNextConnection()
-        InitApplicationPrep("ConnectionChangerTests")
+        InitApplicationPrep(TestForm.TestApp)
         For Each ip In {"127.0.0.1", "127.0.0.1\GFT"}
             setLocalData("", "ServerPath", "")
             Using form = TestForm.Listing("Local=" & ip)

@@ -5,7 +5,8 @@ Imports Xunit
 'FrmConnection as the tests show it: without Activated, which ends any program not started with a product and a database
 Friend Class TestForm
     Inherits FrmConnection
-    Public Const TestData As String = "HKEY_CURRENT_USER\Software\ConnectionChangerTests"
+    Public Const TestApp As String = "ConnectionChangerTests"
+    Public Const TestData As String = "HKEY_CURRENT_USER\Software\" & TestApp
 
     Protected Overrides Sub OnActivated(ByVal e As EventArgs)
     End Sub
@@ -102,7 +103,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub CancelClosesTheWindowAndSavesNothing()
-        InitApplicationPrep("ConnectionChangerTests")
+        InitApplicationPrep(TestForm.TestApp)
         setLocalData("unchanged", "ServerPath", "")
         Using form = TestForm.Listing("Local=127.0.0.1")
             form.GrdIPList.CurrentCell = form.GrdIPList.Rows(0).Cells(1)
